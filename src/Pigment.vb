@@ -35,7 +35,7 @@ End Class
 ''' </summary>
 Public Class PigmentList
     Public Property Items As Pigment()
-    Public Sub New(ByVal Pigs As Pigment())
+    Public Sub New(ByVal ParamArray Pigs As Pigment())
         Items = Pigs
     End Sub
     Public Sub Add(ByVal P As Pigment)
