@@ -19,4 +19,13 @@ Public Class PigmentTests
         OneByOne.RemoveAt(0)
         Assert.Equal({Extra}, OneByOne.Items)
     End Sub
+
+    <Fact>
+    Public Sub FindReturnsTheFirstOfADuplicateNameAndNothingForAnAbsentOne()
+        Dim First As New Pigment("Bg", 1, 1, 1)
+        Dim List As New PigmentList(New Pigment(), First, New Pigment("Bg", 2, 2, 2))
+        Assert.Same(First, List.Find("Bg"))
+        Assert.Null(List.Find("bg"))
+        Assert.Null(List.Find("Lys"))
+    End Sub
 End Class

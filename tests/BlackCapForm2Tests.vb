@@ -1,0 +1,107 @@
+Public Class BlackCapForm2Tests
+    Private Shared Sub ClickOn(ByVal F As Form, ByVal Btn As GdiControl)
+        ClickAt(F, Btn.Location.X + 15, Btn.Location.Y + 10)
+    End Sub
+
+    Private Shared Function Slots(ByVal F As CustomForm) As Integer()
+        Return F.GdiControls.Where(Function(c) c.Visible).Select(Function(c) F.Width - c.Location.X).ToArray
+    End Function
+
+    <Fact>
+    Public Sub PaintsAGradientHeaderWithSubtitleAndItsButtonsAct()
+        Using F As New BlackCapForm2 With {.Text = "Title"}
+            F.Show()
+            Pump()
+            Dim Plain As Bitmap = Render(F)
+            Assert.True(Plain.GetPixel(60, 2).GetBrightness > Plain.GetPixel(60, 28).GetBrightness)
+            Assert.Equal(F.BackColor.ToArgb, Plain.GetPixel(200, 200).ToArgb)
+            F.ExtraText = "Subtitle"
+            Dim Subtitled As Bitmap = Render(F)
+            Dim Changed As Integer = 0
+            For x As Integer = 100 To 300
+                If Plain.GetPixel(x, 22) <> Subtitled.GetPixel(x, 22) Then Changed += 1
+            Next
+            Assert.True(Changed > 0)
+
+            Dim Close As GdiControl = F.GdiControls(0), Min As GdiControl = F.GdiControls(2)
+            Dim Unlit As Bitmap = Close.DrawImage
+            Fire(F, "OnMouseMove", Mouse(Close.Location.X + 15, Close.Location.Y + 10))
+            Assert.NotEqual(Unlit.GetPixel(4, 4), Close.DrawImage.GetPixel(4, 4))
+
+            ClickOn(F, Min)
+            Pump(300)
+            Assert.Equal(CustomForm.AnimateWindowFlags.AW_HIDE Or CustomForm.AnimateWindowFlags.AW_CENTER, LastAnimation(F.Handle))
+            Assert.Equal(FormWindowState.Minimized, F.WindowState)
+            Fire(F, "OnActivated", EventArgs.Empty)
+            Pump(300)
+            Assert.Equal(CustomForm.AnimateWindowFlags.AW_ACTIVATE Or CustomForm.AnimateWindowFlags.AW_CENTER, LastAnimation(F.Handle))
+            Assert.Equal(FormWindowState.Normal, F.WindowState)
+
+            Dim Closed As Boolean = False, Hwnd As IntPtr = F.Handle
+            AddHandler F.FormClosed, Sub() Closed = True
+            F.ControlBox = False
+            ClickOn(F, Close)
+            Assert.False(Closed)
+            F.ControlBox = True
+            ClickOn(F, Close)
+            Assert.Equal(CustomForm.AnimateWindowFlags.AW_HIDE Or CustomForm.AnimateWindowFlags.AW_BLEND, LastAnimation(Hwnd))
+            Assert.True(Closed)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MaximiseTogglesAndItsGlyphFollows()
+        ' Mono reads a maximised state back only from a window that was never shown (see README).
+        Using F As New BlackCapForm2
+            F.CreateControl()
+            Dim Max As GdiControl = F.GdiControls(1)
+            Dim Restored As Bitmap = Max.DrawImage
+            ClickOn(F, Max)
+            Assert.Equal(FormWindowState.Maximized, F.WindowState)
+            Dim Maximised As Bitmap = Max.DrawImage
+            Dim Differ As Boolean = False
+            For x As Integer = 0 To 29
+                For y As Integer = 0 To 19
+                    If Restored.GetPixel(x, y) <> Maximised.GetPixel(x, y) Then Differ = True
+                Next
+            Next
+            Assert.True(Differ)
+            ClickOn(F, F.GdiControls(1))
+            Assert.Equal(FormWindowState.Normal, F.WindowState)
+            F.MaximizeBox = False
+            ClickOn(F, F.GdiControls(1))
+            Assert.Equal(FormWindowState.Normal, F.WindowState)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub HiddenButtonsCloseUpFromTheRight()
+        Using F As New BlackCapForm2
+            Assert.Equal({39, 68, 97}, Slots(F))
+            F.MaximizeButtonVisible = False
+            Assert.Equal({39, 68}, Slots(F))
+            F.CloseButtonVisible = False
+            F.MinimizeButtonVisible = False
+            Assert.Empty(Slots(F))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EachBorderStyleSetsBorderResizingButtonsAndPadding()
+        Using F As New BlackCapForm2
+            F.FormBorderStyle = FormBorderStyle.FixedToolWindow
+            Assert.Equal({3, 0}, {F.ResizeWidth, If(F.Resizeable, 1, 0)})
+            Assert.Equal({32}, Slots(F))
+            Assert.Equal(New Padding(4, 32, 4, 4), F.Padding)
+
+            F.FormBorderStyle = FormBorderStyle.FixedSingle
+            Assert.Equal({7, 0}, {F.ResizeWidth, If(F.Resizeable, 1, 0)})
+            Assert.Equal({36, 65, 94}, Slots(F))
+            Assert.Equal(New Padding(8, 32, 8, 8), F.Padding)
+
+            F.FormBorderStyle = FormBorderStyle.Sizable
+            Assert.Equal({7, 1}, {F.ResizeWidth, If(F.Resizeable, 1, 0)})
+            Assert.Equal({36, 65, 94}, Slots(F))
+        End Using
+    End Sub
+End Class
