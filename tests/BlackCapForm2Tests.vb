@@ -7,21 +7,27 @@ Public Class BlackCapForm2Tests
         Return F.GdiControls.Where(Function(c) c.Visible).Select(Function(c) F.Width - c.Location.X).ToArray
     End Function
 
+    ''' <summary>Counts the pixels in the header's rows 22 to 28 drawn in the title's orange.</summary>
+    Private Shared Function TitleColouredBelowRow22(ByVal B As Bitmap, ByVal F As Form) As Integer
+        Dim Count As Integer = 0
+        For x As Integer = 0 To F.Width - 1
+            For y As Integer = 22 To 28
+                If B.GetPixel(x, y).R > 200 AndAlso B.GetPixel(x, y).B < 100 Then Count += 1
+            Next
+        Next
+        Return Count
+    End Function
+
     <Fact>
     Public Sub PaintsAGradientHeaderWithSubtitleAndItsButtonsAct()
         Using F As New BlackCapForm2 With {.Text = "Title"}
-            F.Show()
-            Pump()
+            ShowSettled(F)
             Dim Plain As Bitmap = Render(F)
             Assert.True(Plain.GetPixel(60, 2).GetBrightness > Plain.GetPixel(60, 28).GetBrightness)
             Assert.Equal(F.BackColor.ToArgb, Plain.GetPixel(200, 200).ToArgb)
             F.ExtraText = "Subtitle"
-            Dim Subtitled As Bitmap = Render(F)
-            Dim Changed As Integer = 0
-            For x As Integer = 100 To 300
-                If Plain.GetPixel(x, 22) <> Subtitled.GetPixel(x, 22) Then Changed += 1
-            Next
-            Assert.True(Changed > 0)
+            Assert.Equal(0, TitleColouredBelowRow22(Plain, F))
+            Assert.True(TitleColouredBelowRow22(Render(F), F) > 0)
 
             Dim Close As GdiControl = F.GdiControls(0), Min As GdiControl = F.GdiControls(2)
             Dim Unlit As Bitmap = Close.DrawImage

@@ -17,7 +17,7 @@ Public Class BlackCapFormTests
                 G.Clear(Color.Lime)
             End Using
             F.Icon = Icon.FromHandle(Ico.GetHicon)
-            F.Show()
+            ShowSettled(F)
             Dim B As Bitmap = Render(F)
             Assert.Equal(Black, B.GetPixel(0, 100).ToArgb)
             Assert.Equal(Color.FromArgb(74, 79, 90).ToArgb, B.GetPixel(1, 100).ToArgb)
@@ -32,14 +32,15 @@ Public Class BlackCapFormTests
             Assert.Contains(Color.FromArgb(15, 16, 19).ToArgb, Header)
             Assert.InRange(Title, 1, 200)
 
-            Dim Close As GdiControl = F.GdiControls(0), Min As GdiControl = F.GdiControls(1), Max As GdiControl = F.GdiControls(2)
+            Dim Close As GdiControl = F.GdiControls(0)
             Assert.Equal({F.Width - 40, F.Width - 98, F.Width - 69}, F.GdiControls.Select(Function(c) c.Location.X))
             Dim Plain As Bitmap = Close.DrawImage
+            Dim Marked As Rectangle
+            AddHandler F.Invalidated, Sub(sender, e) Marked = e.InvalidRect
             Fire(F, "OnMouseMove", Mouse(Centre(Close).X, Centre(Close).Y))
+            Assert.Equal(Close.GetRectangle, Marked)
             Assert.NotEqual(Plain.GetPixel(4, 4), Close.DrawImage.GetPixel(4, 4))
 
-            ClickOn(F, Min)
-            Assert.Equal(CustomForm.AnimateWindowFlags.AW_HIDE Or CustomForm.AnimateWindowFlags.AW_CENTER, LastAnimation(F.Handle))
             Dim Closed As Boolean = False, Hwnd As IntPtr = F.Handle
             AddHandler F.FormClosed, Sub() Closed = True
             ClickOn(F, Close)
@@ -51,10 +52,10 @@ Public Class BlackCapFormTests
     <Fact>
     Public Sub MinimiseAndActivationRestoreAndMaximiseToggles()
         Using F As New BlackCapForm
-            F.Show()
-            Pump()
+            ShowSettled(F)
             ClickOn(F, F.GdiControls(1))
             Pump(300)
+            Assert.Equal(CustomForm.AnimateWindowFlags.AW_HIDE Or CustomForm.AnimateWindowFlags.AW_CENTER, LastAnimation(F.Handle))
             Assert.Equal(FormWindowState.Minimized, F.WindowState)
             Fire(F, "OnActivated", EventArgs.Empty)
             Pump(300)

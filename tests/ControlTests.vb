@@ -23,10 +23,13 @@ Public Class ControlTests
     Public Sub SwitchTogglesOnAClickBesideTheSliderAndFollowsADrag()
         Using F As New Form, S As New BcSwitch With {.Size = New Size(101, 30)}
             F.Controls.Add(S)
-            F.Show()
+            ShowSettled(F)
             Dim Changes As Integer = 0
             AddHandler S.CheckedChanged, Sub() Changes += 1
             Dim Off As Bitmap = Render(S)
+            S.OffText = ""
+            Assert.True(Differs(Off, Render(S)))
+            S.OffText = "Off"
             Fire(S, "OnMouseClick", Mouse(80, 15))
             Assert.True(S.Checked)
             Assert.Equal(1, Changes)
@@ -41,8 +44,9 @@ Public Class ControlTests
             Drag(S, 20, 60)
             Assert.True(S.Checked)
 
+            Dim Labelled As Bitmap = Render(S)
             S.OnText = ""
-            Assert.True(Differs(OnState, Render(S)))
+            Assert.True(Differs(Labelled, Render(S)))
         End Using
     End Sub
 
@@ -50,7 +54,7 @@ Public Class ControlTests
     Public Sub SwitchSliderSetsCheckedFromAQuarterOfTheWidth()
         Using F As New Form, S As New BcSwitch With {.Size = New Size(101, 30)}
             F.Controls.Add(S)
-            F.Show()
+            ShowSettled(F)
             Render(S)
             S.FlyttSlider(Mouse(10, 0))
             S.FlyttSlider(Mouse(33, 0))
@@ -72,7 +76,7 @@ Public Class ControlTests
                 AddHandler Box.CheckedChenged, Sub() Log.Add(Box.Text & " " & Box.Checked)
             Next
             F.Controls.AddRange(Boxes)
-            F.Show()
+            ShowSettled(F)
             Fire(Boxes(0), "OnClick", EventArgs.Empty)
             Fire(Boxes(1), "OnClick", EventArgs.Empty)
             Assert.Equal({False, True, False}, Boxes.Select(Function(r) r.Checked))
@@ -90,7 +94,7 @@ Public Class ControlTests
     Public Sub RadioBoxRaisesCheckedChengedOnlyOnRealChanges()
         Using F As New Form, R As New BcRadioBox, Other As New BcRadioBox
             F.Controls.AddRange({R, Other})
-            F.Show()
+            ShowSettled(F)
             Dim Changes As Integer = 0
             AddHandler R.CheckedChenged, Sub() Changes += 1
             AddHandler Other.CheckedChenged, Sub() Changes += 1
@@ -107,7 +111,7 @@ Public Class ControlTests
     Public Sub TrackBarTakesItsValueFromAClickOrADragAndHighlightsOnHover()
         Using F As New Form, T As New BcTrackBar With {.Size = New Size(200, 30)}
             F.Controls.Add(T)
-            F.Show()
+            ShowSettled(F)
             T.OffText = "A"
             T.OnText = "A"
             Dim Values As New List(Of Integer)
@@ -124,6 +128,7 @@ Public Class ControlTests
             Assert.Equal(Values.Distinct.Count, Values.Count)
 
             T.Value = 0
+            Fire(T, "OnMouseLeave", EventArgs.Empty)
             Dim Rest As Bitmap = Render(T)
             Fire(T, "OnMouseMove", Mouse(3, 15))
             Assert.True(Differs(Rest, Render(T)))
@@ -136,7 +141,7 @@ Public Class ControlTests
     Public Sub TrackBarClampsToItsLimitsAndMinimumPullsValueUp()
         Using F As New Form, T As New BcTrackBar With {.Size = New Size(200, 30), .Maximum = 15, .Minimum = 5}
             F.Controls.Add(T)
-            F.Show()
+            ShowSettled(F)
             Assert.Equal(5, T.Value)
             Render(T)
             Fire(T, "OnMouseClick", Mouse(197, 15))
@@ -158,7 +163,7 @@ Public Class ControlTests
     Public Sub SeparatorPaintsABlackRowOverALightRowFadingAtBothEnds()
         Using F As New Form, S As New BcSeparator With {.Size = New Size(101, 6)}
             F.Controls.Add(S)
-            F.Show()
+            ShowSettled(F)
             Dim B As Bitmap = Render(S)
             Assert.Equal(Color.Black.ToArgb, B.GetPixel(50, 0).ToArgb)
             Assert.Equal(Color.FromArgb(74, 79, 90).ToArgb, B.GetPixel(50, 1).ToArgb)

@@ -29,7 +29,7 @@ Public Class CustomFormTests
             Next
             F.GdiControls.AddRange({Back, Front, Hidden})
             AddHandler F.UpdateGrapics, Sub(ByRef G As Graphics) G.FillRectangle(Brushes.Red, 0, 0, 100, 100)
-            F.Show()
+            ShowSettled(F)
 
             Dim B As Bitmap = Render(F)
             Assert.Equal(Color.Red.ToArgb, B.GetPixel(10, 10).ToArgb)
@@ -49,8 +49,7 @@ Public Class CustomFormTests
     <Fact>
     Public Sub HeaderPressMovesAndEdgePressResizesTheWindow()
         Using F As New Host
-            F.Show()
-            Pump()
+            ShowSettled(F)
             PressAt(F, 100, 20)
             PressAt(F, F.Width - 3, 100)
             Assert.Equal(Cursors.SizeWE, F.Cursor)
@@ -72,8 +71,7 @@ Public Class CustomFormTests
     <Fact>
     Public Sub CornersWinOverTheEdgesTheyJoin()
         Using F As New Host
-            F.Show()
-            Pump()
+            ShowSettled(F)
             Dim W As Integer = F.Width, H As Integer = F.Height
             PressAt(F, 3, 3)
             Assert.Equal(Cursors.SizeNWSE, F.Cursor)
@@ -92,7 +90,7 @@ Public Class CustomFormTests
     <Fact>
     Public Sub AnimationsCallAnimateWindowWithTheirFlags()
         Using F As New Host
-            F.Show()
+            ShowSettled(F)
             F.CenterShow(150)
             Assert.Equal(CustomForm.AnimateWindowFlags.AW_ACTIVATE Or CustomForm.AnimateWindowFlags.AW_CENTER, LastAnimation(F.Handle))
             F.CenterHide()

@@ -60,7 +60,7 @@ Public Class GdiTests
         Assert.Equal({"Paint 30x15", "Enter", "Move", "Click", "Down", "Leave"}, Log)
 
         Using F As New Form
-            F.Show()
+            ShowSettled(F)
             Dim Marked As Rectangle
             AddHandler F.Invalidated, Sub(s, e) Marked = e.InvalidRect
             Ctl.Invalidate(F)

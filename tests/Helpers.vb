@@ -15,6 +15,12 @@ Module Helpers
         Loop While Now < Until
     End Sub
 
+    ''' <summary>Shows F and lets the window manager place it before a test reads positions.</summary>
+    Sub ShowSettled(ByVal F As Form)
+        F.Show()
+        Pump(200)
+    End Sub
+
     Sub Fire(ByVal Target As Control, ByVal Name As String, ByVal e As EventArgs)
         Target.GetType.GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Target, {e})
     End Sub
