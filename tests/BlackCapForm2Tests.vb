@@ -1,8 +1,4 @@
 Public Class BlackCapForm2Tests
-    Private Shared Sub ClickOn(ByVal F As Form, ByVal Btn As GdiControl)
-        ClickAt(F, Btn.Location.X + 15, Btn.Location.Y + 10)
-    End Sub
-
     Private Shared Function Slots(ByVal F As CustomForm) As Integer()
         Return F.GdiControls.Where(Function(c) c.Visible).Select(Function(c) F.Width - c.Location.X).ToArray
     End Function
@@ -29,29 +25,13 @@ Public Class BlackCapForm2Tests
             Assert.Equal(0, TitleColouredBelowRow22(Plain, F))
             Assert.True(TitleColouredBelowRow22(Render(F), F) > 0)
 
-            Dim Close As GdiControl = F.GdiControls(0), Min As GdiControl = F.GdiControls(2)
-            Dim Unlit As Bitmap = Close.DrawImage
-            Fire(F, "OnMouseMove", Mouse(Close.Location.X + 15, Close.Location.Y + 10))
-            Assert.NotEqual(Unlit.GetPixel(4, 4), Close.DrawImage.GetPixel(4, 4))
-
-            ClickOn(F, Min)
-            Pump(300)
-            Assert.Equal(CustomForm.AnimateWindowFlags.AW_HIDE Or CustomForm.AnimateWindowFlags.AW_CENTER, LastAnimation(F.Handle))
-            Assert.Equal(FormWindowState.Minimized, F.WindowState)
-            Fire(F, "OnActivated", EventArgs.Empty)
-            Pump(300)
-            Assert.Equal(CustomForm.AnimateWindowFlags.AW_ACTIVATE Or CustomForm.AnimateWindowFlags.AW_CENTER, LastAnimation(F.Handle))
-            Assert.Equal(FormWindowState.Normal, F.WindowState)
-
-            Dim Closed As Boolean = False, Hwnd As IntPtr = F.Handle
-            AddHandler F.FormClosed, Sub() Closed = True
+            AssertHoverLights(F, F.GdiControls(0))
+            AssertMinimisesAndRestores(F, F.GdiControls(2))
             F.ControlBox = False
-            ClickOn(F, Close)
-            Assert.False(Closed)
+            ClickOn(F, F.GdiControls(0))
+            Assert.False(F.IsDisposed)
             F.ControlBox = True
-            ClickOn(F, Close)
-            Assert.Equal(CustomForm.AnimateWindowFlags.AW_HIDE Or CustomForm.AnimateWindowFlags.AW_BLEND, LastAnimation(Hwnd))
-            Assert.True(Closed)
+            AssertClosesWithFade(F, F.GdiControls(0))
         End Using
     End Sub
 

@@ -1,15 +1,4 @@
 Public Class BlackCapFormTests
-    Private Shared ReadOnly Black As Integer = Color.Black.ToArgb
-
-    ''' <summary>The centre of a caption button as a client point of its form.</summary>
-    Private Shared Function Centre(ByVal Btn As GdiControl) As Point
-        Return Btn.Location + New Size(Btn.Size.Width \ 2, Btn.Size.Height \ 2)
-    End Function
-
-    Private Shared Sub ClickOn(ByVal F As Form, ByVal Btn As GdiControl)
-        ClickAt(F, Centre(Btn).X, Centre(Btn).Y)
-    End Sub
-
     <Fact>
     Public Sub PaintsItsChromeAndItsCaptionButtonsAct()
         Using Ico As New Bitmap(32, 32), F As New BlackCapForm With {.Text = "Title", .ShowIcon = True}
@@ -19,7 +8,7 @@ Public Class BlackCapFormTests
             F.Icon = Icon.FromHandle(Ico.GetHicon)
             ShowSettled(F)
             Dim B As Bitmap = Render(F)
-            Assert.Equal(Black, B.GetPixel(0, 100).ToArgb)
+            Assert.Equal(Color.Black.ToArgb, B.GetPixel(0, 100).ToArgb)
             Assert.Equal(Color.FromArgb(74, 79, 90).ToArgb, B.GetPixel(1, 100).ToArgb)
             Assert.Equal(F.BackColor.ToArgb, B.GetPixel(200, 200).ToArgb)
             Assert.Equal(Color.Lime.ToArgb, B.GetPixel(15, 15).ToArgb)
@@ -32,20 +21,9 @@ Public Class BlackCapFormTests
             Assert.Contains(Color.FromArgb(15, 16, 19).ToArgb, Header)
             Assert.InRange(Title, 1, 200)
 
-            Dim Close As GdiControl = F.GdiControls(0)
             Assert.Equal({F.Width - 40, F.Width - 98, F.Width - 69}, F.GdiControls.Select(Function(c) c.Location.X))
-            Dim Plain As Bitmap = Close.DrawImage
-            Dim Marked As Rectangle
-            AddHandler F.Invalidated, Sub(sender, e) Marked = e.InvalidRect
-            Fire(F, "OnMouseMove", Mouse(Centre(Close).X, Centre(Close).Y))
-            Assert.Equal(Close.GetRectangle, Marked)
-            Assert.NotEqual(Plain.GetPixel(4, 4), Close.DrawImage.GetPixel(4, 4))
-
-            Dim Closed As Boolean = False, Hwnd As IntPtr = F.Handle
-            AddHandler F.FormClosed, Sub() Closed = True
-            ClickOn(F, Close)
-            Assert.Equal(CustomForm.AnimateWindowFlags.AW_HIDE Or CustomForm.AnimateWindowFlags.AW_BLEND, LastAnimation(Hwnd))
-            Assert.True(Closed)
+            AssertHoverLights(F, F.GdiControls(0))
+            AssertClosesWithFade(F, F.GdiControls(0))
         End Using
     End Sub
 
@@ -53,15 +31,7 @@ Public Class BlackCapFormTests
     Public Sub MinimiseAndActivationRestoreAndMaximiseToggles()
         Using F As New BlackCapForm
             ShowSettled(F)
-            ClickOn(F, F.GdiControls(1))
-            Pump(300)
-            Assert.Equal(CustomForm.AnimateWindowFlags.AW_HIDE Or CustomForm.AnimateWindowFlags.AW_CENTER, LastAnimation(F.Handle))
-            Assert.Equal(FormWindowState.Minimized, F.WindowState)
-            Fire(F, "OnActivated", EventArgs.Empty)
-            Pump(300)
-            Assert.Equal(CustomForm.AnimateWindowFlags.AW_ACTIVATE Or CustomForm.AnimateWindowFlags.AW_CENTER, LastAnimation(F.Handle))
-            Assert.True(F.Visible)
-            Assert.Equal(FormWindowState.Normal, F.WindowState)
+            AssertMinimisesAndRestores(F, F.GdiControls(1))
         End Using
         ' Mono reads a maximised state back only from a window that was never shown (see README).
         Using F As New BlackCapForm

@@ -116,13 +116,12 @@ Public Class ControlTests
             T.OnText = "A"
             Dim Values As New List(Of Integer)
             AddHandler T.ValueChanged, Sub() Values.Add(T.Value)
-            Dim Plain As Bitmap = Render(T)
+            Render(T)
             Fire(T, "OnMouseClick", Mouse(100, 15))
             Assert.Equal({5}, Values)
             T.Value = 5
             Assert.Equal({5}, Values)
 
-            Render(T)
             Drag(T, 100, 130)
             Assert.InRange(T.Value, 6, 9)
             Assert.Equal(Values.Distinct.Count, Values.Count)

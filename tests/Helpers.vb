@@ -15,8 +15,12 @@ Module Helpers
         Loop While Now < Until
     End Sub
 
-    ''' <summary>Shows F and lets the window manager place it before a test reads positions.</summary>
+    ''' <summary>
+    ''' Shows F and lets the window manager place it before a test reads positions. The pointer is
+    ''' parked in the screen's far corner first, so that no real move reaches F meanwhile.
+    ''' </summary>
     Sub ShowSettled(ByVal F As Form)
+        Cursor.Position = New Point(Screen.PrimaryScreen.Bounds.Right - 1, Screen.PrimaryScreen.Bounds.Bottom - 1)
         F.Show()
         Pump(200)
     End Sub
@@ -33,6 +37,42 @@ Module Helpers
     Sub ClickAt(ByVal F As Form, ByVal x As Integer, ByVal y As Integer)
         Cursor.Position = F.Location + New Size(x, y)
         Fire(F, "OnClick", EventArgs.Empty)
+    End Sub
+
+    ''' <summary>Moves the pointer over a caption button of F and raises F's Click there.</summary>
+    Sub ClickOn(ByVal F As Form, ByVal Btn As GdiControl)
+        ClickAt(F, Btn.Location.X + Btn.Size.Width \ 2, Btn.Location.Y + Btn.Size.Height \ 2)
+    End Sub
+
+    ''' <summary>A move over a caption button must repaint that button, now lit.</summary>
+    Sub AssertHoverLights(ByVal F As CustomForm, ByVal Btn As GdiControl)
+        Dim Unlit As Bitmap = Btn.DrawImage, Marked As New List(Of Rectangle)
+        AddHandler F.Invalidated, Sub(sender, e) Marked.Add(e.InvalidRect)
+        Fire(F, "OnMouseMove", Mouse(Btn.Location.X + 15, Btn.Location.Y + 10))
+        Assert.Contains(Btn.GetRectangle, Marked)
+        Assert.NotEqual(Unlit.GetPixel(4, 4), Btn.DrawImage.GetPixel(4, 4))
+    End Sub
+
+    ''' <summary>The minimise button must hide and minimise F, and activating F must bring it back.</summary>
+    Sub AssertMinimisesAndRestores(ByVal F As Form, ByVal Min As GdiControl)
+        ClickOn(F, Min)
+        Pump(300)
+        Assert.Equal(CustomForm.AnimateWindowFlags.AW_HIDE Or CustomForm.AnimateWindowFlags.AW_CENTER, LastAnimation(F.Handle))
+        Assert.Equal(FormWindowState.Minimized, F.WindowState)
+        Fire(F, "OnActivated", EventArgs.Empty)
+        Pump(300)
+        Assert.Equal(CustomForm.AnimateWindowFlags.AW_ACTIVATE Or CustomForm.AnimateWindowFlags.AW_CENTER, LastAnimation(F.Handle))
+        Assert.True(F.Visible)
+        Assert.Equal(FormWindowState.Normal, F.WindowState)
+    End Sub
+
+    ''' <summary>The close button must fade F out and close it.</summary>
+    Sub AssertClosesWithFade(ByVal F As Form, ByVal Close As GdiControl)
+        Dim Closed As Boolean = False, Hwnd As IntPtr = F.Handle
+        AddHandler F.FormClosed, Sub() Closed = True
+        ClickOn(F, Close)
+        Assert.Equal(CustomForm.AnimateWindowFlags.AW_HIDE Or CustomForm.AnimateWindowFlags.AW_BLEND, LastAnimation(Hwnd))
+        Assert.True(Closed)
     End Sub
 
     ''' <summary>Paints C through its own OnPaint onto a new bitmap of its size.</summary>
