@@ -7,7 +7,7 @@
 Module Helpers
     Declare Sub AnimateWindowLastCall Lib "user32.dll" (ByRef hwnd As IntPtr, ByRef time As Integer, ByRef flags As Integer)
 
-    Sub Pump(Optional ByVal ms As Integer = 50)
+    Sub Pump(ByVal ms As Integer)
         Dim Until As Date = Now.AddMilliseconds(ms)
         Do
             Application.DoEvents()
