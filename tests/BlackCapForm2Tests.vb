@@ -44,14 +44,7 @@ Public Class BlackCapForm2Tests
             Dim Restored As Bitmap = Max.DrawImage
             ClickOn(F, Max)
             Assert.Equal(FormWindowState.Maximized, F.WindowState)
-            Dim Maximised As Bitmap = Max.DrawImage
-            Dim Differ As Boolean = False
-            For x As Integer = 0 To 29
-                For y As Integer = 0 To 19
-                    If Restored.GetPixel(x, y) <> Maximised.GetPixel(x, y) Then Differ = True
-                Next
-            Next
-            Assert.True(Differ)
+            Assert.True(Differs(Restored, Max.DrawImage))
             ClickOn(F, F.GdiControls(1))
             Assert.Equal(FormWindowState.Normal, F.WindowState)
             F.MaximizeBox = False

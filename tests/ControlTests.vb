@@ -1,13 +1,4 @@
 Public Class ControlTests
-    Private Shared Function Differs(ByVal A As Bitmap, ByVal B As Bitmap) As Boolean
-        For x As Integer = 0 To A.Width - 1
-            For y As Integer = 0 To A.Height - 1
-                If A.GetPixel(x, y) <> B.GetPixel(x, y) Then Return True
-            Next
-        Next
-        Return False
-    End Function
-
     ''' <summary>Presses at one point, lets the control's drag timer follow the pointer to another, and releases.</summary>
     Private Shared Sub Drag(ByVal C As Control, ByVal FromX As Integer, ByVal ToX As Integer)
         Cursor.Position = C.PointToScreen(New Point(FromX, 15))

@@ -75,6 +75,15 @@ Module Helpers
         Assert.True(Closed)
     End Sub
 
+    Function Differs(ByVal A As Bitmap, ByVal B As Bitmap) As Boolean
+        For x As Integer = 0 To A.Width - 1
+            For y As Integer = 0 To A.Height - 1
+                If A.GetPixel(x, y) <> B.GetPixel(x, y) Then Return True
+            Next
+        Next
+        Return False
+    End Function
+
     ''' <summary>Paints C through its own OnPaint onto a new bitmap of its size.</summary>
     Function Render(ByVal C As Control) As Bitmap
         Dim B As New Bitmap(C.Width, C.Height)
