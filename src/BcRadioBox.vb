@@ -125,7 +125,9 @@ Public Class BcRadioBox
         ' Reduced by one so an ellipse of diameter H stays inside the last pixel row and column.
         H -= 1
 
-        G.DrawString(Text, Font, New SolidBrush(ForeColor), 0, 0)
+        Dim Fore As New SolidBrush(ForeColor)
+        G.DrawString(Text, Font, Fore, 0, 0)
+        Fore.Dispose()
 
         If Checked Then
             G.FillEllipse(C.Find("OSel").ToBrush, 1 + W.Width, 1, H - 2, H - 2)

@@ -79,38 +79,46 @@ Partial Public Class BcSwitch
         S1 = G.MeasureString(Me.OffText, Me.Font)
         S2 = G.MeasureString(Me.OnText, Me.Font)
 
-        G.DrawImage(GdiMethods.RoundedRectangle(Me.C.Find("OLys").Value, Me.Size, 10, Me.C.Find("Bg").Value), _
-                    0, 0)
+        Dim Bmp As Bitmap = GdiMethods.RoundedRectangle(Me.C.Find("OLys").Value, Me.Size, 10, Me.C.Find("Bg").Value)
+        G.DrawImage(Bmp, 0, 0)
+        Bmp.Dispose()
 
-        G.DrawImage(GdiMethods.RoundedRectangle(Color.Black, _
+        Bmp = GdiMethods.RoundedRectangle(Color.Black, _
                                                 Me.Size - New Size(2, 2), 10, _
-                                                Me.C.Find("Bg").Value), _
-                                                1, 1)
+                                                Me.C.Find("Bg").Value)
+        G.DrawImage(Bmp, 1, 1)
+        Bmp.Dispose()
 
 
         ' The value handed to FiksO grows with SliderPos. For Width 101 it runs from about 1.9 at
         ' minX (1*100/48/1.1) to about 92.8 at maxX, so the track's highlight strengthens as the
         ' slider moves right.
-        G.DrawImage(GdiMethods.ErstattFarge(GdiMethods.RoundedRectangle(Color.Black, Me.Size - New Size(4, 4), 10, Me.C.Find("OSel").Value), GdiMethods.FiksO(Me.C.Find("OSel").Value, (SliderPos * 100 / (maxX - minX) / 1.1))), _
-                    2, 2)
+        Bmp = GdiMethods.ErstattFarge(GdiMethods.RoundedRectangle(Color.Black, Me.Size - New Size(4, 4), 10, Me.C.Find("OSel").Value), GdiMethods.FiksO(Me.C.Find("OSel").Value, (SliderPos * 100 / (maxX - minX) / 1.1)))
+        G.DrawImage(Bmp, 2, 2)
+        Bmp.Dispose()
 
         ' Both labels are centred on a quarter point: Off on 3W/4 and On on W/4. The slider, half
         ' the width, covers whichever label belongs to the inactive side.
-        G.DrawString(Me.OffText, Me.Font, Me.C.Find("Skygge").ToBrush, W - S1.Width / 2 - W / 4, (Me.Height / 2 - S1.Height / 2))
-        G.DrawString(Me.OnText, Me.Font, Me.C.Find("Skygge").ToBrush, (W / 2) / 2 - S2.Width / 2, Me.Height / 2 - S2.Height / 2)
+        Dim Skygge As Brush = Me.C.Find("Skygge").ToBrush
+        G.DrawString(Me.OffText, Me.Font, Skygge, W - S1.Width / 2 - W / 4, (Me.Height / 2 - S1.Height / 2))
+        G.DrawString(Me.OnText, Me.Font, Skygge, (W / 2) / 2 - S2.Width / 2, Me.Height / 2 - S2.Height / 2)
+        Skygge.Dispose()
 
         ' The slider is Width - W/2 wide, so 51 pixels for Width 101, and is drawn at SliderPos so
         ' it follows the drag.
-        G.DrawImage(GdiMethods.RoundedRectangle(Color.Black, Me.Size - New Size(CInt(W / 2), 2), 10, Me.C.Find("BgMørk").Value), _
-                    Me.SliderPos, 1)
-        G.DrawImage(GdiMethods.RoundedRectangle(Me.C.Find("OLys").Value, Me.Size - New Size(CInt(W / 2 + 2), 4), 10, Me.C.Find("BgMørk").Value), _
-                    Me.SliderPos + 1, 2)
+        Bmp = GdiMethods.RoundedRectangle(Color.Black, Me.Size - New Size(CInt(W / 2), 2), 10, Me.C.Find("BgMørk").Value)
+        G.DrawImage(Bmp, Me.SliderPos, 1)
+        Bmp.Dispose()
+        Bmp = GdiMethods.RoundedRectangle(Me.C.Find("OLys").Value, Me.Size - New Size(CInt(W / 2 + 2), 4), 10, Me.C.Find("BgMørk").Value)
+        G.DrawImage(Bmp, Me.SliderPos + 1, 2)
+        Bmp.Dispose()
 
         ' Sel is true only between a MouseDown on the slider and the next MouseUp, so this overlay
         ' marks a drag in progress.
         If Sel Then
-            G.DrawImage(GdiMethods.ErstattFarge(GdiMethods.RoundedRectangle(Me.C.Find("Tom").Value, Me.Size - New Size(CInt(W / 2 + 2), 4), 10, Me.C.Find("OSel").Value), Me.C.Find("OSel").Value),
-                         SliderPos + 1, 2)
+            Bmp = GdiMethods.ErstattFarge(GdiMethods.RoundedRectangle(Me.C.Find("Tom").Value, Me.Size - New Size(CInt(W / 2 + 2), 4), 10, Me.C.Find("OSel").Value), Me.C.Find("OSel").Value)
+            G.DrawImage(Bmp, SliderPos + 1, 2)
+            Bmp.Dispose()
 
         End If
 

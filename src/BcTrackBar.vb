@@ -245,14 +245,18 @@ Public Class BcTrackBar
                 ' Maximum 10 and Value 3 give 30, so the left button gets 70 and the right gets
                 ' 30. Any exception while building or drawing either tint is swallowed, so the
                 ' rest of the control still paints.
-                .FillRectangle(New SolidBrush(GdiMethods.FiksO(Me.C.Find("OSel").Value, 100 - Prosent_OSel)), 2, 2, S1X - 3, H2 - 3)
+                Dim Tint As New SolidBrush(GdiMethods.FiksO(Me.C.Find("OSel").Value, 100 - Prosent_OSel))
+                .FillRectangle(Tint, 2, 2, S1X - 3, H2 - 3)
+                Tint.Dispose()
                 .DrawString(Me.OffText, Me.Font, Me.C.Find("OSkygge").ToBrush, 5, (Me.Height / 2) - (S1.Height / 2))
             Catch
             End Try
 
             'Selected n
             Try
-                .FillRectangle(New SolidBrush(GdiMethods.FiksO(Me.C.Find("OSel").Value, Prosent_OSel)), B2 - S2X + 2, 2, S2X - 3, H2 - 3)
+                Dim Tint As New SolidBrush(GdiMethods.FiksO(Me.C.Find("OSel").Value, Prosent_OSel))
+                .FillRectangle(Tint, B2 - S2X + 2, 2, S2X - 3, H2 - 3)
+                Tint.Dispose()
                 .DrawString(Me.OnText, Me.Font, Me.C.Find("OSkygge").ToBrush, (B2 - S2X) + 5, (Me.Height / 2) - (S1.Height / 2))
             Catch
             End Try
@@ -318,6 +322,7 @@ Public Class BcTrackBar
         End Get
         Set(ByVal v As Integer)
             _Maximum = v
+            If Me.Value > Me.Maximum Then Me.Value = Me.Maximum
             Invalidate()
         End Set
     End Property
@@ -358,10 +363,12 @@ Public Class BcTrackBar
 
     ''' <summary>
     ''' Centres the thumb on the click point. A click on either end button puts SliderPos outside
-    ''' the track, so OppdaterValue clamps the value to Minimum or Maximum.
+    ''' the track, so OppdaterValue clamps the value to Minimum or Maximum. The click that ends a
+    ''' thumb drag comes before MouseUp and leaves the thumb where the drag put it.
     ''' </summary>
     Private Sub TrackBar_MouseClick(ByVal sender As Object, ByVal e As MouseEventArgs) _
         Handles MyBase.MouseClick
+        If SliderSel Then Exit Sub
         Me.SliderPos = e.X - Me.SliderW / 2
         OppdaterValue()
         Invalidate()

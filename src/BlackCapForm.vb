@@ -115,7 +115,9 @@ Public Class BlackCapForm
         With G
             ' The fill stops one pixel short of the right and bottom edges. The black border drawn
             ' afterwards covers that pixel.
-            .FillRectangle(New SolidBrush(BackColor), 0, 0, Wm1, Hm1)
+            Dim Back As New SolidBrush(BackColor)
+            .FillRectangle(Back, 0, 0, Wm1, Hm1)
+            Back.Dispose()
             ' The header band is filled across the full Width to HeaderHeigth, and the stripes and
             ' separator lines are drawn over it.
             .FillRectangle(C.Find("BgMørk").ToBrush, 0, 0, Width, HeaderHeigth)
@@ -148,7 +150,9 @@ Public Class BlackCapForm
             If ShowIcon Then
                 ' The icon is scaled into a 26 by 26 box at (5, 3), which fits inside the 30-pixel
                 ' header.
-                If Not Icon.ToBitmap.Equals(Nothing) Then .DrawImage(Icon.ToBitmap, 5, 3, 26, 26)
+                Dim Ico As Bitmap = Icon.ToBitmap
+                If Not Ico.Equals(Nothing) Then .DrawImage(Ico, 5, 3, 26, 26)
+                Ico.Dispose()
             End If
         End With
 
@@ -204,7 +208,11 @@ Public Class BlackCapForm
             If CloseBtn.MouseInside AndAlso ControlBox Then .FillRectangle(C.Find("OSel").ToBrush, 2, 2, W - 4, H - 4)
             ' When ControlBox is off, the hover fill above is skipped and a black layer at alpha
             ' 100 dims the whole button instead.
-            If ControlBox = False Then .FillRectangle(New SolidBrush(Color.FromArgb(100, Color.Black)), 1, 1, W - 2, H - 2)
+            If ControlBox = False Then
+                Dim Wash As New SolidBrush(Color.FromArgb(100, Color.Black))
+                .FillRectangle(Wash, 1, 1, W - 2, H - 2)
+                Wash.Dispose()
+            End If
             '------------------------- Den grå x ------------------
             .DrawString("x", Font, C.Find("Skygge").ToBrush, Convert.ToInt32((W / 2) - (strSize.Width / 2)), Convert.ToInt32((H / 2) - (strSize.Height / 2)))
 
@@ -250,6 +258,7 @@ Public Class BlackCapForm
             If MinimizeBox = False Then .FillRectangle(New SolidBrush(Color.FromArgb(100, Color.Black)), 1, 1, W - 2, H - 2)
             '--------------------------------------------------------------------------
             .DrawString("0", FontA, C.Find("Skygge").ToBrush, Convert.ToInt32((W / 2) - (strSize.Width / 2)), 0)
+            FontA.Dispose()
             '--------------------------------------------------------------------------
         End With
 
@@ -299,6 +308,7 @@ Public Class BlackCapForm
             If MaximizeBox = False Then .FillRectangle(New SolidBrush(Color.FromArgb(100, Color.Black)), 1, 1, W - 2, H - 2)
             '------------------------------------------------
             .DrawString(A, FontA, C.Find("Skygge").ToBrush, Convert.ToInt32((W / 2) - (strSize.Width / 2)), 0)
+            FontA.Dispose()
 
         End With
 

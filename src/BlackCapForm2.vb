@@ -123,11 +123,11 @@ Public Class BlackCapForm2 : Inherits CustomForm
             '  [ ( FRAME )----------------------------  ]
             Dim Size As SizeF = .MeasureString(Me.Text, Me.Font)
             Dim Size2 As SizeF = .MeasureString(Me.ExtraText, NewFont)
-            ' A blank or whitespace-only ExtraText selects the single-line layout. There the title
+            ' An empty, blank or Nothing ExtraText selects the single-line layout. There the title
             ' is centred vertically, with a black copy drawn one pixel right and one down as a
             ' shadow. For a measured height of 16, the shadow lands at y = 10 and the text at y =
             ' 9.
-            If ExtraText.Trim = Nothing Then
+            If String.IsNullOrWhiteSpace(ExtraText) Then
                 .DrawString(Me.Text, Me.Font, Brushes.Black, CInt(W / 2 - Size.Width / 2) + 1, CInt((HeaderHeigth / 2) - Size.Height / 2) + 3)
                 .DrawString(Me.Text, Me.Font, New SolidBrush(Me.ForeColor), CInt(W / 2 - Size.Width / 2), CInt(HeaderHeigth / 2 - Size.Height / 2) + 2)
             Else
@@ -142,10 +142,13 @@ Public Class BlackCapForm2 : Inherits CustomForm
                 .DrawString(Me.ExtraText, NewFont, Brushes.Black, CInt(W / 2 - Size2.Width / 2) + 1, CInt(HeaderHeigth - Size2.Height) - 1)
                 .DrawString(Me.ExtraText, NewFont, New SolidBrush(GdiMethods.LysneFarge(Me.ForeColor, 20)), CInt(W / 2 - Size2.Width / 2), CInt(HeaderHeigth - Size2.Height) - 2)
             End If
-            If Me.ShowIcon AndAlso Not Icon.ToBitmap Is Nothing Then
+            NewFont.Dispose()
+            Dim Ico As Bitmap = If(Me.ShowIcon, Icon.ToBitmap, Nothing)
+            If Me.ShowIcon AndAlso Not Ico Is Nothing Then
                 ' The icon is always drawn at 26 by 26 in the top-left corner, whatever the icon's
                 ' own size.
-                .DrawImage(Icon.ToBitmap, 5, 3, 26, 26)
+                .DrawImage(Ico, 5, 3, 26, 26)
+                Ico.Dispose()
             End If
 
         End With
@@ -233,6 +236,7 @@ Public Class BlackCapForm2 : Inherits CustomForm
             If MinimizeBtn.MouseInside AndAlso MinimizeBox Then .FillRectangle(C.Find("OSel").ToBrush, 2, 2, W - 4, H - 4)
             If Not MinimizeBox Then .FillRectangle(New SolidBrush(Color.FromArgb(100, Color.Black)), 1, 1, W - 2, H - 2)
             .DrawString("0", WebFonts, C.Find("Skygge").ToBrush, CInt(W / 2 - Size.Width / 2), 0)
+            WebFonts.Dispose()
         End With
     End Sub
 
@@ -278,6 +282,7 @@ Public Class BlackCapForm2 : Inherits CustomForm
             If MaximizeBtn.MouseInside AndAlso MaximizeBox Then .FillRectangle(C.Find("OSel").ToBrush, 2, 2, W - 4, H - 4)
             If Not MaximizeBox Then .FillRectangle(New SolidBrush(Color.FromArgb(100, Color.Black)), 1, 1, W - 2, H - 2)
             .DrawString(StrX, WebFonts, C.Find("Skygge").ToBrush, CInt(W / 2 - Size.Width / 2), 0)
+            WebFonts.Dispose()
         End With
 
     End Sub

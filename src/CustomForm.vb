@@ -35,11 +35,14 @@ Public Class CustomForm
         Dim s As Graphics
         s = Graphics.FromImage(B)
         RaiseEvent UpdateGrapics(s)
+        s.Dispose()
         With G
             .SmoothingMode = Drawing2D.SmoothingMode.HighQuality
             For Each ctl As GdiControl In GdiControls 'b graphics'
                 If Not ctl.Visible Then Continue For
-                .DrawImage(ctl.DrawImage, ctl.Location)
+                Dim Img As Bitmap = ctl.DrawImage
+                .DrawImage(Img, ctl.Location)
+                Img.Dispose()
             Next
         End With
         e.Graphics.DrawImage(B, 0, 0)

@@ -63,6 +63,7 @@ Public Class GdiControl
         Dim B As Bitmap = New Bitmap(Size.Width, Size.Height)
         Dim G As Graphics = Graphics.FromImage(B)
         RaiseEvent Paint(G, B.Width, B.Height)
+        G.Dispose()
         Return B
     End Function
     Public Function GetRectangle() As Rectangle

@@ -35,6 +35,7 @@ Public Class GdiMethods
             .DrawLine(P, 0, h, 0, Height - h)
             .DrawLine(P, Width, h, Width, Height - h)
         End With
+        G.Dispose() : P.Dispose() : Fill.Dispose() : Invis.Dispose()
         Return B
     End Function
     ''' <summary>
@@ -82,9 +83,11 @@ Public Class GdiMethods
                     Farge = Color.FromArgb(127, Farge)
                     Dim B2 As New Bitmap(1, 1)
                     Dim G As Graphics = Graphics.FromImage(B2)
-                    G.FillRectangle(New SolidBrush(c), 0, 0, 1, 1)
-                    G.FillRectangle(New SolidBrush(Farge), 0, 0, 1, 1)
+                    Dim Bc As New SolidBrush(c), Bf As New SolidBrush(Farge)
+                    G.FillRectangle(Bc, 0, 0, 1, 1)
+                    G.FillRectangle(Bf, 0, 0, 1, 1)
                     B.SetPixel(x, y, B2.GetPixel(0, 0))
+                    Bc.Dispose() : Bf.Dispose() : G.Dispose() : B2.Dispose()
                 End If
             Next
         Next

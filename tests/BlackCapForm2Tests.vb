@@ -24,6 +24,8 @@ Public Class BlackCapForm2Tests
             F.ExtraText = "Subtitle"
             Assert.Equal(0, TitleColouredBelowRow22(Plain, F))
             Assert.True(TitleColouredBelowRow22(Render(F), F) > 0)
+            F.ExtraText = Nothing
+            Assert.False(Differs(Plain, Render(F)))
 
             AssertHoverLights(F, F.GdiControls(0))
             AssertMinimisesAndRestores(F, F.GdiControls(2))

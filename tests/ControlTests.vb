@@ -38,6 +38,8 @@ Public Class ControlTests
             Dim Labelled As Bitmap = Render(S)
             S.OnText = ""
             Assert.True(Differs(Labelled, Render(S)))
+            S.Size = New Size(500, 200)
+            Assert.InRange(GrowthMB(30, Sub() Render(S).Dispose()), -100, 20)
         End Using
     End Sub
 

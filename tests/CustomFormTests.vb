@@ -28,7 +28,11 @@ Public Class CustomFormTests
                 AddHandler Pair.Item1.Click, Sub() Log.Add(Name & " Click")
             Next
             F.GdiControls.AddRange({Back, Front, Hidden})
-            AddHandler F.UpdateGrapics, Sub(ByRef G As Graphics) G.FillRectangle(Brushes.Red, 0, 0, 100, 100)
+            Dim Kept As Graphics = Nothing
+            AddHandler F.UpdateGrapics, Sub(ByRef G As Graphics)
+                                            G.FillRectangle(Brushes.Red, 0, 0, 100, 100)
+                                            Kept = G
+                                        End Sub
             ShowSettled(F)
 
             Dim B As Bitmap = Render(F)
@@ -36,6 +40,11 @@ Public Class CustomFormTests
             Assert.Equal(Color.Blue.ToArgb, B.GetPixel(55, 55).ToArgb)
             Assert.Equal(Color.Lime.ToArgb, B.GetPixel(65, 65).ToArgb)
             Assert.Equal(Color.White.ToArgb, B.GetPixel(150, 150).ToArgb)
+            Assert.ThrowsAny(Of ArgumentException)(Function() Kept.DpiX)
+            F.Size = New Size(800, 800)
+            Back.Size = F.Size
+            Assert.InRange(GrowthMB(30, Sub() Render(F).Dispose()), -100, 20)
+            Back.Size = New Size(20, 20)
 
             Fire(F, "OnMouseMove", Mouse(55, 55))
             Fire(F, "OnMouseMove", Mouse(65, 65))

@@ -93,6 +93,25 @@ Module Helpers
         Return B
     End Function
 
+    Private Structure MallocStats
+        Public Arena, OrdBlks, SmBlks, HBlks, HBlkHd, UsmBlks, FsmBlks, UordBlks, FordBlks, KeepCost As UIntPtr
+    End Structure
+    Private Declare Function mallinfo2 Lib "libc.so.6" () As MallocStats
+
+    ''' <summary>
+    ''' How many megabytes of native memory stay allocated after Act runs Times times, following one
+    ''' run to warm up: GDI+ objects that are never disposed keep theirs until a collection.
+    ''' </summary>
+    Function GrowthMB(ByVal Times As Integer, ByVal Act As Action) As Long
+        Act()
+        Dim Before As MallocStats = mallinfo2()
+        For i As Integer = 1 To Times
+            Act()
+        Next
+        Dim After As MallocStats = mallinfo2()
+        Return (CLng(After.UordBlks.ToUInt64) + CLng(After.HBlkHd.ToUInt64) - CLng(Before.UordBlks.ToUInt64) - CLng(Before.HBlkHd.ToUInt64)) \ 1048576
+    End Function
+
     Function LastAnimation(ByVal Expected As IntPtr) As CustomForm.AnimateWindowFlags
         Dim Hwnd As IntPtr, Time, Flags As Integer
         AnimateWindowLastCall(Hwnd, Time, Flags)
