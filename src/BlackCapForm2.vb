@@ -144,7 +144,7 @@ Public Class BlackCapForm2 : Inherits CustomForm
             End If
             NewFont.Dispose()
             Dim Ico As Bitmap = If(Me.ShowIcon, Icon.ToBitmap, Nothing)
-            If Me.ShowIcon AndAlso Not Ico Is Nothing Then
+            If Not Ico Is Nothing Then
                 ' The icon is always drawn at 26 by 26 in the top-left corner, whatever the icon's
                 ' own size.
                 .DrawImage(Ico, 5, 3, 26, 26)
