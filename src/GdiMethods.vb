@@ -12,7 +12,6 @@ Public Class GdiMethods
         Dim G As Graphics = Graphics.FromImage(B)
         Dim P As New Pen(BorderColor)
         Dim Fill As New SolidBrush(FillColor)
-        Dim Invis As New SolidBrush(Color.FromArgb(0, 0, 0, 0))
         Dim Width As Integer = B.Width - 1
         Dim Height As Integer = B.Height - 1
         Dim r As Integer = Rounding
@@ -35,7 +34,7 @@ Public Class GdiMethods
             .DrawLine(P, 0, h, 0, Height - h)
             .DrawLine(P, Width, h, Width, Height - h)
         End With
-        G.Dispose() : P.Dispose() : Fill.Dispose() : Invis.Dispose()
+        G.Dispose() : P.Dispose() : Fill.Dispose()
         Return B
     End Function
     ''' <summary>
