@@ -108,10 +108,8 @@ Public Class BlackCapForm
     ''' they overlap.
     ''' </summary>
     Private Sub Form_UpdateGrapics(ByRef G As Graphics) Handles Me.UpdateGrapics
-        '-------------------- 1 ---------------------
         Dim Wm1 As Integer = Width - 1
         Dim Hm1 As Integer = Height - 1
-        '-------------------- 2 ---------------------
         With G
             ' The fill stops one pixel short of the right and bottom edges. The black border drawn
             ' afterwards covers that pixel.
@@ -139,7 +137,6 @@ Public Class BlackCapForm
             'Indre Lys
             .DrawLine(Pens.Black, 0, HeaderHeigth + 1, Wm1, HeaderHeigth + 1)
             'Til kanten
-            '-------------------- 5 ---------------------
             Dim strSize As SizeF = .MeasureString(Text, Font)
             ' The shadow copy is drawn first, one pixel right and one pixel down from the coloured
             ' title. Example: Wm1 400, text 100 by 16 and header 30 give the title at (150, 9) and
@@ -292,22 +289,20 @@ Public Class BlackCapForm
             .DrawRectangle(Pens.Black, 1, 1, W - 3, H - 3)
             '----------------------------------------------
             Dim FontA As New Font("Webdings", Font.Size)
-            Dim A = "" 'string
-            A = "1"
             '-----------------------------------------------
             Dim strSize As SizeF = .MeasureString("0", FontA)
-            ' Draws the same four-way outline as the minimise button, using the glyph held in A in
-            ' the Webdings font.
-            .DrawString(A, FontA, C.Find("OLys").ToBrush, Convert.ToInt32((W / 2) - (strSize.Width / 2)) + 1, 0) 'Formdannelsen
-            .DrawString(A, FontA, C.Find("OLys").ToBrush, Convert.ToInt32((W / 2) - (strSize.Width / 2)) - 1, 0)
-            .DrawString(A, FontA, C.Find("OLys").ToBrush, Convert.ToInt32((W / 2) - (strSize.Width / 2)), 1)
-            .DrawString(A, FontA, C.Find("OLys").ToBrush, Convert.ToInt32((W / 2) - (strSize.Width / 2)), -1)
+            ' Draws the same four-way outline as the minimise button, using the glyph "1" in the
+            ' Webdings font.
+            .DrawString("1", FontA, C.Find("OLys").ToBrush, Convert.ToInt32((W / 2) - (strSize.Width / 2)) + 1, 0) 'Formdannelsen
+            .DrawString("1", FontA, C.Find("OLys").ToBrush, Convert.ToInt32((W / 2) - (strSize.Width / 2)) - 1, 0)
+            .DrawString("1", FontA, C.Find("OLys").ToBrush, Convert.ToInt32((W / 2) - (strSize.Width / 2)), 1)
+            .DrawString("1", FontA, C.Find("OLys").ToBrush, Convert.ToInt32((W / 2) - (strSize.Width / 2)), -1)
             '------------------------------------------------
             If MaximizeBtn.MouseInside AndAlso MaximizeBox Then .FillRectangle(C.Find("OSel").ToBrush, 2, 2, W - 4, H - 4)
             ' Dims the button when MaximizeBox is off, just as the other two buttons do.
             If MaximizeBox = False Then .FillRectangle(New SolidBrush(Color.FromArgb(100, Color.Black)), 1, 1, W - 2, H - 2)
             '------------------------------------------------
-            .DrawString(A, FontA, C.Find("Skygge").ToBrush, Convert.ToInt32((W / 2) - (strSize.Width / 2)), 0)
+            .DrawString("1", FontA, C.Find("Skygge").ToBrush, Convert.ToInt32((W / 2) - (strSize.Width / 2)), 0)
             FontA.Dispose()
 
         End With
