@@ -8,7 +8,7 @@ Public Class BlackCapForm
 
     ''' <summary>
     ''' Declared WithEvents so the Handles clauses below stay attached: each new instance assigned
-    ''' in SkinTest_Resize takes over the Click, Paint and mouse handlers from the old one.
+    ''' in CreateButtons takes over the Click, Paint and mouse handlers from the old one.
     ''' </summary>
     Private WithEvents CloseBtn As GdiControl
     Private WithEvents MinimizeBtn As GdiControl
@@ -38,7 +38,7 @@ Public Class BlackCapForm
         BackColor = C.Find("Bg").Value
 
         ' Called directly so the buttons exist before the first Resize event fires.
-        SkinTest_Resize()
+        CreateButtons()
     End Sub
 
     Private Sub InitializePigments()
@@ -91,7 +91,7 @@ Public Class BlackCapForm
     ''' Buttons are 30 by 20 at y 6, anchored to the right edge. For Width 400 they start at x 302
     ''' (minimise), 331 (maximise) and 360 (close), leaving a 10-pixel margin on the right.
     ''' </summary>
-    Private Sub SkinTest_Resize() Handles Me.Resize
+    Private Sub CreateButtons() Handles Me.Resize
         CloseBtn = New GdiControl(Width - 40, 6, 30, 20)
         MaximizeBtn = New GdiControl(Width - 69, 6, 30, 20)
         MinimizeBtn = New GdiControl(Width - 98, 6, 30, 20)
