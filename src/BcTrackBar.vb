@@ -22,8 +22,8 @@ Public Class BcTrackBar
     ''' causes no redraw.
     ''' </summary>
     Public Sub KjekkSS1(ByVal e As MouseEventArgs)
-        Dim Tullerect1 As New Rectangle(0, 0, S1.Width + 10, Height)
-        If Tullerect1.IntersectsWith(New Rectangle(e.X, e.Y, 1, 1)) Then
+        Dim Zone As New Rectangle(0, 0, S1.Width + 10, Height)
+        If Zone.IntersectsWith(New Rectangle(e.X, e.Y, 1, 1)) Then
             If ss1 = True Then
                 Exit Sub
             End If
@@ -43,9 +43,9 @@ Public Class BcTrackBar
     ''' draws it.
     ''' </summary>
     Public Sub KjekkSS2(ByVal e As MouseEventArgs)
-        Dim Tullerect2 As New Rectangle(Width - 1 - (S2.Width + 10), 0, S2.Width + 10, Height)
+        Dim Zone As New Rectangle(Width - 1 - (S2.Width + 10), 0, S2.Width + 10, Height)
 
-        If Tullerect2.IntersectsWith(New Rectangle(e.X, e.Y, 1, 1)) Then
+        If Zone.IntersectsWith(New Rectangle(e.X, e.Y, 1, 1)) Then
             If ss2 = True Then
                 Exit Sub
             End If
@@ -65,8 +65,8 @@ Public Class BcTrackBar
     ''' whether a drag may begin.
     ''' </summary>
     Public Sub KjekkSS3(ByVal e As MouseEventArgs)
-        Dim Tullerect3 As New Rectangle(Me.SliderPos, 0, SliderW, Height)
-        If Tullerect3.IntersectsWith(New Rectangle(e.X, e.Y, 1, 1)) Then
+        Dim Zone As New Rectangle(Me.SliderPos, 0, SliderW, Height)
+        If Zone.IntersectsWith(New Rectangle(e.X, e.Y, 1, 1)) Then
             If ss3 = True Then
                 Exit Sub
             End If
@@ -453,22 +453,22 @@ Public Class BcTrackBar
         Dim b2 As Integer = B - S1X - Spacing - S2X - Spacing - Me.SliderW
 
         'Hacking the Value
-        Dim AverageValueVariable As Decimal = ((((Me.SliderPos - (S1X + Spacing)) * 100) / b2))
-        Dim SliderQtyPerOne As Decimal = 100 / (Me.Maximum - Me.Minimum)
-        AverageValueVariable /= SliderQtyPerOne
-        AverageValueVariable += Me.Minimum
+        Dim NewValue As Decimal = ((((Me.SliderPos - (S1X + Spacing)) * 100) / b2))
+        Dim PercentPerStep As Decimal = 100 / (Me.Maximum - Me.Minimum)
+        NewValue /= PercentPerStep
+        NewValue += Me.Minimum
 
         'Dette var ny: Godtar ikke usynlige verdier.
-        If AverageValueVariable < Me.Minimum Then
+        If NewValue < Me.Minimum Then
             ' Positions outside the track, such as clicks on an end button, map past the limits,
             ' so the result is clamped here.
-            AverageValueVariable = Me.Minimum
-        ElseIf AverageValueVariable > Me.Maximum Then
-            AverageValueVariable = Me.Maximum
+            NewValue = Me.Minimum
+        ElseIf NewValue > Me.Maximum Then
+            NewValue = Me.Maximum
         End If
         ' Convert.ToInt32 on a Decimal rounds to the nearest whole number, with halves going to
         ' the even one; for example, 2.5 becomes 2.
-        Me.Value = Convert.ToInt32(AverageValueVariable)
+        Me.Value = Convert.ToInt32(NewValue)
         Invalidate()
     End Sub
 
