@@ -73,11 +73,8 @@ Partial Public Class BcSwitch
         End If
 
         Dim G As Graphics = e.Graphics
-        Dim S1 As New SizeF
-        Dim S2 As New SizeF
-
-        S1 = G.MeasureString(Me.OffText, Me.Font)
-        S2 = G.MeasureString(Me.OnText, Me.Font)
+        Dim S1 As SizeF = G.MeasureString(Me.OffText, Me.Font)
+        Dim S2 As SizeF = G.MeasureString(Me.OnText, Me.Font)
 
         Dim Bmp As Bitmap = GdiMethods.RoundedRectangle(Me.C.Find("OLys").Value, Me.Size, 10, Me.C.Find("Bg").Value)
         G.DrawImage(Bmp, 0, 0)
