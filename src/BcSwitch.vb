@@ -133,9 +133,9 @@ Partial Public Class BcSwitch
         End Get
         Set(ByVal value As Boolean)
             Me._Checked = value
-            ' rs is true only while KjekkAktiv runs, so a drag keeps the slider where the mouse
-            ' put it. Any other assignment jumps it to an end.
-            If Not rs Then If Not value Then Me.SliderPos = 0 Else Me.SliderPos = Me.Width
+            ' FromSlider is true only while KjekkAktiv runs, so a drag keeps the slider where the
+            ' mouse put it. Any other assignment jumps it to an end.
+            If Not FromSlider Then If Not value Then Me.SliderPos = 0 Else Me.SliderPos = Me.Width
             Me.Invalidate()
             ' The event fires on every assignment, even when the value is unchanged.
             RaiseEvent CheckedChanged()
@@ -145,7 +145,7 @@ Partial Public Class BcSwitch
 
     Private SliderPos As Integer = 0
     Private Sel As Boolean = False
-    Private rs As Boolean = False
+    Private FromSlider As Boolean = False
 
 
     Private _Checked As Boolean = False
@@ -240,14 +240,14 @@ Partial Public Class BcSwitch
         ' For Width 101 the threshold is 25 (101/4 rounded), so a slider left of that means
         ' unchecked.
         Dim min As Integer = Me.Width / 4
-        Me.rs = True
+        Me.FromSlider = True
         If Me.SliderPos < min Then
             If Me.Checked = True Then Me.Checked = False : Me.Invalidate()
         Else
             If Me.Checked = False Then Me.Checked = True : Me.Invalidate()
         End If
 
-        Me.rs = False
+        Me.FromSlider = False
     End Sub
 
 End Class
