@@ -115,13 +115,12 @@ Public Class BcRadioBox
 
         G.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
 
-        Dim W = G.MeasureString(Text, Font)
+        Dim TextSize = G.MeasureString(Text, Font)
         Dim H = Height
         ' The width fits the text, a circle whose diameter equals the height, and the spacing. For
         ' example, text measuring 60 wide at height 20 gives 60 + 20 + 3 = 83. The height is kept.
-        Size = New Size(W.Width + H + spacing, H)
+        Size = New Size(TextSize.Width + H + spacing, H)
 
-        Dim WW = Width - 1
         ' Reduced by one so an ellipse of diameter H stays inside the last pixel row and column.
         H -= 1
 
@@ -130,15 +129,15 @@ Public Class BcRadioBox
         Fore.Dispose()
 
         If Checked Then
-            G.FillEllipse(C.Find("OSel").ToBrush, 1 + W.Width, 1, H - 2, H - 2)
+            G.FillEllipse(C.Find("OSel").ToBrush, 1 + TextSize.Width, 1, H - 2, H - 2)
         Else
-            G.FillEllipse(C.Find("BgMørk").ToBrush, 1 + W.Width, 1, H - 2, H - 2)
+            G.FillEllipse(C.Find("BgMørk").ToBrush, 1 + TextSize.Width, 1, H - 2, H - 2)
         End If
         ' Three rings sit inside each other. At height 20, H is 19, so the rings are 19, 17 and 15
         ' wide at offsets 0, 1 and 2 past the text width. The fill matches the black middle ring.
-        G.DrawEllipse(C.Find("OLys").ToPen(1), 0 + W.Width, 0, H, H)
-        G.DrawEllipse(Pens.Black, 1 + W.Width, 1, H - 2, H - 2)
-        G.DrawEllipse(C.Find("OLys").ToPen(1), 2 + W.Width, 2, H - 4, H - 4)
+        G.DrawEllipse(C.Find("OLys").ToPen(1), 0 + TextSize.Width, 0, H, H)
+        G.DrawEllipse(Pens.Black, 1 + TextSize.Width, 1, H - 2, H - 2)
+        G.DrawEllipse(C.Find("OLys").ToPen(1), 2 + TextSize.Width, 2, H - 4, H - 4)
 
         G = Nothing
 
