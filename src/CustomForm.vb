@@ -32,8 +32,7 @@ Public Class CustomForm
         B = New Bitmap(Me.Width, Me.Height)
         G = Graphics.FromImage(B)
         G.Clear(Me.BackColor)
-        Dim s As Graphics
-        s = Graphics.FromImage(B)
+        Dim s As Graphics = Graphics.FromImage(B)
         RaiseEvent UpdateGrapics(s)
         s.Dispose()
         With G
