@@ -98,7 +98,6 @@ Public Class BlackCapForm2 : Inherits CustomForm
     Private Sub Form_UpdateGrapics(ByRef G As Graphics) Handles Me.UpdateGrapics
 
         Dim W = Me.Width - 1, H = Me.Height - 1
-        Dim Mid As Integer = CInt((HeaderHeigth + 1) / 2)
 
         With G
             .FillRectangle(New SolidBrush(C.Find("BgMørk").Value), 0, 0, W, H)
