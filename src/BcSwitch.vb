@@ -58,9 +58,8 @@ Partial Public Class BcSwitch
 
         ' With Width 101, W is 100, so the slider may travel from minX 1 to maxX 49 (100 - 50 -
         ' 1).
-        Dim W, H, minX, maxX As Integer
+        Dim W, minX, maxX As Integer
         W = Me.Width - 1
-        H = Me.Height - 1
         minX = 1
         maxX = W - (W / 2) - 1
 
